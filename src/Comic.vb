@@ -91,6 +91,71 @@ Public Class Comic
     End Property
 
     ''' <summary>
+    ''' Fills ComicPages: an archive is extracted and a PDF's pages are rendered into TempFolder, and a
+    ''' folder is read in place. Every image file, also in subfolders, is a page, in name order; a text
+    ''' file is taken as the read-me. An Unknown type gives no pages.
+    ''' </summary>
+    Public Sub LoadPages()
+        Dim folder As String = Me.TempFolder
+
+        Select Case Me.ArchiveType
+            Case eComic2010.ArchiveType.CBZ, eComic2010.ArchiveType.CBR
+                ' The folder may have gone since the constructor made it, with the Dispose of an
+                ' earlier comic of the same name.
+                IO.Directory.CreateDirectory(folder)
+                Using stream As IO.Stream = IO.File.OpenRead(Me.Path), reader As IReader = ReaderFactory.Open(stream)
+                    reader.WriteAllToDirectory(folder, New ExtractionOptions With {.ExtractFullPath = True, .Overwrite = True})
+                End Using
+
+            Case eComic2010.ArchiveType.PDF
+                IO.Directory.CreateDirectory(folder)
+                Me.renderPdfPages(folder)
+
+            Case eComic2010.ArchiveType.OpenDirectory
+                folder = IO.Path.GetFullPath(Me.Path)
+
+            Case Else
+                Return
+
+        End Select
+
+        For Each f As String In IO.Directory.GetFiles(folder, "*", IO.SearchOption.AllDirectories)
+            If FileChecker.CheckImageFileName(f) Then
+                Me._fileList.Add(f)
+            ElseIf LCase(IO.Path.GetExtension(f)) = ".txt" Then
+                Me.readMePath = f
+            End If
+
+        Next
+
+        Me._fileList.Sort()
+        For Each f As String In Me._fileList
+            Me.ComicPages.Add(New comicPage(f))
+        Next
+
+    End Sub
+
+    ''' <summary>
+    ''' Writes each page as a PNG file whose name keeps the page order.
+    ''' </summary>
+    Private Sub renderPdfPages(ByVal folder As String)
+        Using doc As IDocReader = DocLib.Instance.GetDocReader(Me.Path, New PageDimensions(2.0))
+            For i As Integer = 0 To doc.GetPageCount() - 1
+                Using page As IPageReader = doc.GetPageReader(i)
+                    Dim pixels As Byte() = page.GetImage(New NaiveTransparencyRemover(255, 255, 255))
+                    Using bmp As New System.Drawing.Bitmap(page.GetPageWidth(), page.GetPageHeight(), System.Drawing.Imaging.PixelFormat.Format32bppArgb)
+                        Dim data As System.Drawing.Imaging.BitmapData = bmp.LockBits(New System.Drawing.Rectangle(0, 0, bmp.Width, bmp.Height), System.Drawing.Imaging.ImageLockMode.WriteOnly, bmp.PixelFormat)
+                        Runtime.InteropServices.Marshal.Copy(pixels, 0, data.Scan0, pixels.Length)
+                        bmp.UnlockBits(data)
+                        bmp.Save(IO.Path.Combine(folder, String.Format("page{0:D5}.png", i + 1)), System.Drawing.Imaging.ImageFormat.Png)
+                    End Using
+                End Using
+            Next
+        End Using
+
+    End Sub
+
+    ''' <summary>
     ''' Deletes depth-first. Failures are ignored, so a locked file leaves it and its parent folders
     ''' on disk.
     ''' </summary>

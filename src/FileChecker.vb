@@ -27,7 +27,7 @@ Public Class FileChecker
 
             End If
 
-            Dim signature As Byte() = New Byte(signatureSize) {}
+            Dim signature As Byte() = New Byte(signatureSize - 1) {}
             Dim bytesRequired As Integer = signatureSize
             Dim index As Integer = 0
             ' Read may return fewer bytes than asked, so keep reading until the signature buffer
@@ -89,7 +89,7 @@ Public Class FileChecker
             If fs.Length < signatureSize Then
 
             Else
-                Dim signature As Byte() = New Byte(signatureSize) {}
+                Dim signature As Byte() = New Byte(signatureSize - 1) {}
                 Dim bytesRequired As Integer = signatureSize
                 Dim index As Integer = 0
                 While bytesRequired > 0

@@ -28,7 +28,7 @@ Public Class comicArchiveTypeConverter
             Case ArchiveType.CBZ
                 bmpImage.UriSource = New Uri("pack://application:,,,/eComic2010;component/Resources/cbz_blue-014.png")
             Case ArchiveType.PDF
-
+                bmpImage.UriSource = New Uri("pack://application:,,,/eComic2010;component/Resources/folder-image.png")
             Case ArchiveType.OpenDirectory
                 bmpImage.UriSource = New Uri("pack://application:,,,/eComic2010;component/Resources/folder-image.png")
             Case ArchiveType.Unknown
