@@ -89,11 +89,11 @@ Public Class MostRecentFiles
 
         ' When full, the oldest entry (the first) is dropped to keep at most MaxCount items.
         If Items.Count >= MaxCount Then
-            Items.RemoveAt(0)
+            Me.RemoveAt(0)
 
         End If
 
-        Items.Add(item)
+        Me.Add(item)
     End Sub
 
 End Class
