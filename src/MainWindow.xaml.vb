@@ -3,6 +3,11 @@ Partial Public Class MainWindow
     Private _readingList As ReadingList
     Private _recentFiles As New MostRecentFiles
 
+    ''' <summary>
+    ''' The scale of every page; the mouse wheel changes it when "Mouse wheel zooms" is set.
+    ''' </summary>
+    Public ReadOnly Property PageZoom As New ScaleTransform
+
     Public Sub New()
         InitializeComponent()
         Me.setRecentCount()
@@ -122,6 +127,49 @@ Partial Public Class MainWindow
             My.Settings.Save()
             Me.setRecentCount()
         End If
+
+    End Sub
+
+    Private Sub lstPages_PreviewMouseWheel(ByVal sender As Object, ByVal e As MouseWheelEventArgs) Handles lstPages.PreviewMouseWheel
+        If CType(My.Settings.MouseWheelZoom, Boolean) Then
+            Dim factor As Double = If(e.Delta > 0, 1.1, 1 / 1.1)
+            Me.PageZoom.ScaleX *= factor
+            Me.PageZoom.ScaleY *= factor
+            e.Handled = True
+        End If
+
+    End Sub
+
+    ''' <summary>
+    ''' The loupe shows while the right mouse button is held over the pages.
+    ''' </summary>
+    Private Sub lstPages_PreviewMouseRightButtonDown(ByVal sender As Object, ByVal e As MouseButtonEventArgs) Handles lstPages.PreviewMouseRightButtonDown
+        Me.brdLoupe.Visibility = Visibility.Visible
+        Me.lstPages.CaptureMouse()
+        Me.moveLoupe(e.GetPosition(Me.lstPages))
+        e.Handled = True
+
+    End Sub
+
+    Private Sub lstPages_PreviewMouseMove(ByVal sender As Object, ByVal e As MouseEventArgs) Handles lstPages.PreviewMouseMove
+        If Me.brdLoupe.IsVisible Then
+            Me.moveLoupe(e.GetPosition(Me.lstPages))
+        End If
+
+    End Sub
+
+    Private Sub lstPages_PreviewMouseRightButtonUp(ByVal sender As Object, ByVal e As MouseButtonEventArgs) Handles lstPages.PreviewMouseRightButtonUp
+        Me.brdLoupe.Visibility = Visibility.Collapsed
+        Me.lstPages.ReleaseMouseCapture()
+        e.Handled = True
+
+    End Sub
+
+    Private Sub moveLoupe(ByVal p As Point)
+        Dim size As Double = Me.brdLoupe.Width / My.Settings.LoupeMagnification
+        CType(Me.brdLoupe.Background, VisualBrush).Viewbox = New Rect(p.X - size / 2, p.Y - size / 2, size, size)
+        Canvas.SetLeft(Me.brdLoupe, p.X - Me.brdLoupe.Width / 2)
+        Canvas.SetTop(Me.brdLoupe, p.Y - Me.brdLoupe.Height / 2)
 
     End Sub
 
