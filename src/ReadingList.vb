@@ -51,7 +51,7 @@ Public Class ReadingList
     End Function
 
     Public Function getFileByIndex(ByVal index As Integer) As String
-        If index >= 0 AndAlso index <= _readingList.Count Then
+        If index >= 0 AndAlso index < _readingList.Count Then
             _curFile = _readingList(index)
             _curIndex = index
         Else
