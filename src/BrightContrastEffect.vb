@@ -13,8 +13,7 @@ Public Class BrightContrastEffect
 
     Public Sub New()
         If m_Shader.UriSource Is Nothing Then
-            m_Shader.UriSource =
-                                  New Uri(("pack://application:,,,/CustomPixelRender;component/bricon.ps"))
+            m_Shader.UriSource = New Uri("pack://application:,,,/CustomPixelRender;component/bricon.ps")
         End If
         PixelShader = m_Shader
         ' Pushes the current values to the shader now, so the 0 defaults apply before any property
@@ -24,9 +23,8 @@ Public Class BrightContrastEffect
         Me.UpdateShaderValue(BrightContrastEffect.ContrastProperty)
     End Sub
 
-    Public Shared ReadOnly InputProperty As DependencyProperty _
-        = _
-        ShaderEffect.RegisterPixelShaderSamplerProperty(("Input"), GetType(BrightContrastEffect), 0)
+    Public Shared ReadOnly InputProperty As DependencyProperty =
+        ShaderEffect.RegisterPixelShaderSamplerProperty("Input", GetType(BrightContrastEffect), 0)
 
 
     Public Property Input() As Brush
@@ -41,12 +39,9 @@ Public Class BrightContrastEffect
     ''' <summary>
     ''' Brightness goes to shader constant register 0 and defaults to 0.
     ''' </summary>
-    Public Shared ReadOnly BrightnessProperty As DependencyProperty _
-        = _
-        DependencyProperty.Register( _
-            ("Brightness"), GetType(Double), GetType(BrightContrastEffect), New UIPropertyMetadata(CDbl(0),  _
-                                                                                                     ShaderEffect.PixelShaderConstantCallback _
-                                                                                                      (0)))
+    Public Shared ReadOnly BrightnessProperty As DependencyProperty =
+        DependencyProperty.Register("Brightness", GetType(Double), GetType(BrightContrastEffect),
+            New UIPropertyMetadata(0.0, ShaderEffect.PixelShaderConstantCallback(0)))
 
 
     Public Property Brightness() As Double
@@ -61,12 +56,9 @@ Public Class BrightContrastEffect
     ''' <summary>
     ''' Contrast goes to shader constant register 1 and defaults to 0.
     ''' </summary>
-    Public Shared ReadOnly ContrastProperty As DependencyProperty _
-        = _
-        DependencyProperty.Register( _
-            ("Contrast"), GetType(Double), GetType(BrightContrastEffect), New UIPropertyMetadata(CDbl(0),  _
-                                                                                                     ShaderEffect.PixelShaderConstantCallback _
-                                                                                                      (1)))
+    Public Shared ReadOnly ContrastProperty As DependencyProperty =
+        DependencyProperty.Register("Contrast", GetType(Double), GetType(BrightContrastEffect),
+            New UIPropertyMetadata(0.0, ShaderEffect.PixelShaderConstantCallback(1)))
 
 
     Public Property Contrast() As Double
