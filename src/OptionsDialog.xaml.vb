@@ -32,7 +32,7 @@ Partial Public Class OptionsDialog
         End If
 
         sldLoupe.Value = My.Settings.LoupeMagnification
-        chkUpdates.IsChecked = CType(My.Settings.CheckForUpdates, Boolean)
+        chkUpdates.IsChecked = My.Settings.CheckForUpdates
         chkReptMetrics.IsChecked = My.Settings.ReportMetrics
 
     End Sub
