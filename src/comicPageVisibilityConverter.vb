@@ -3,7 +3,7 @@ Imports System.Windows.Data
 Imports System.Windows.Media.Imaging
 Imports System.Windows
 
-<ValueConversion(GetType(Object), GetType(BitmapImage))> _
+<ValueConversion(GetType(Object), GetType(Visibility))> _
 Public Class comicPageVisibilityConverter
     Implements IValueConverter
 
