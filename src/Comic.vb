@@ -18,18 +18,18 @@ Public Class Comic
 
         Me.Path = fileName
         If IO.File.Exists(Me.Path) Then
-            Dim tf As String
+            Dim fileExt As String
             Dim ext As String = IO.Path.GetExtension(Me.Path)
             ext = Replace(ext, ".", "")
-            tf = LCase(Trim(ext))
+            fileExt = LCase(Trim(ext))
 
             ' The extension decides first; file signatures are only read when the extension is not
             ' recognised.
-            If tf = "cbz" OrElse tf = "zip" OrElse tf = "gzip" Then
+            If fileExt = "cbz" OrElse fileExt = "zip" OrElse fileExt = "gzip" Then
                 Me.ArchiveType = eComic2010.ArchiveType.CBZ
-            ElseIf tf = "rar" OrElse tf = "cbr" Then
+            ElseIf fileExt = "rar" OrElse fileExt = "cbr" Then
                 Me.ArchiveType = eComic2010.ArchiveType.CBR
-            ElseIf tf = "pdf" Then
+            ElseIf fileExt = "pdf" Then
                 Me.ArchiveType = eComic2010.ArchiveType.PDF
             Else
                 'We couldn't find the file via it's extension, now lets poke inside and see what it is

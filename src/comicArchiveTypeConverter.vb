@@ -10,12 +10,12 @@ Public Class comicArchiveTypeConverter
     Public Function Convert(ByVal value As Object, ByVal targetType As Type, ByVal parameter As Object, ByVal culture As CultureInfo) As Object Implements System.Windows.Data.IValueConverter.Convert
 
         ' A missing comic is shown with the Unknown icon.
-        Dim i As Comic = CType(value, Comic)
+        Dim c As Comic = CType(value, Comic)
         Dim at As ArchiveType
-        If i Is Nothing Then
+        If c Is Nothing Then
             at = ArchiveType.Unknown
         Else
-            at = i.ArchiveType
+            at = c.ArchiveType
         End If
 
         Dim bmpImage As BitmapImage = New BitmapImage()
